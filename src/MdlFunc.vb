@@ -17,10 +17,10 @@ Module MdlFunc
 
     Private Const NINSHO_KEY As String = "YOUR_NINSHO_KEY"
 
-    Friend Const URL_DOMAIN As String = "https://www.cloud-portal.example/"
-    Private Const URL_API As String = URL_DOMAIN & "IxratoExt/Ajax/RHuspMVC.asmx/"
-    Private Const URL_TOKEN As String = URL_API & "CallGetToken"
-    Private Const URL_HASPCUSTOMERDATA As String = URL_API & "CallGetHuspCustomerData"
+    Friend ReadOnly URL_DOMAIN As String = If(Environment.GetEnvironmentVariable("WEBVERIFICATION_URL_DOMAIN"), "https://www.cloud-portal.example/")
+    Private ReadOnly URL_API As String = URL_DOMAIN & "IxratoExt/Ajax/RHuspMVC.asmx/"
+    Private ReadOnly URL_TOKEN As String = URL_API & "CallGetToken"
+    Private ReadOnly URL_HASPCUSTOMERDATA As String = URL_API & "CallGetHuspCustomerData"
 
     Private Const AWS_METHOD As String = "POST"                                             '通信メソッド
     Private Const AWS_REQUEST_HEADER As String = "application/x-www-form-urlencoded;charset=utf-8"
@@ -262,9 +262,9 @@ Module MdlFunc
         Dim retValue As String = ""
         Try
             Dim objWMIService As String = "SELECT * FROM Win32_NetworkAdapterConfiguration"
-            Dim objItems As Management.ManagementObjectSearcher = New Management.ManagementObjectSearcher(objWMIService)
-            Dim colItems As Management.ManagementObjectCollection = objItems.Get()
-            For Each objItem As Management.ManagementObject In colItems
+            Dim objItems As ManagementObjectSearcher = New ManagementObjectSearcher(objWMIService)
+            Dim colItems As ManagementObjectCollection = objItems.Get()
+            For Each objItem As ManagementObject In colItems
                 ' The last IP-enabled adapter that WMI lists wins. With none, the value stays
                 ' empty.
                 If CBool(objItem("IPEnabled")) Then
