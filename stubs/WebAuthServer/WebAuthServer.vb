@@ -52,6 +52,7 @@ Module WebAuthServer
         Return JsonSerializer.Serialize(New With {.Status = If(m_tokens.Remove(Value(p_values, "ONE_PASS")), 1, 2)})
     End Function
 
+    ''' <summary>受け取った JSON の値を文字列で返す。キーが無ければ空文字</summary>
     Private Function Value(p_values As Dictionary(Of String, JsonElement), p_key As String) As String
         Return If(p_values.ContainsKey(p_key), p_values(p_key).ToString(), "")
     End Function
