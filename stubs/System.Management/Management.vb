@@ -1,7 +1,6 @@
 ' WMI のスタンドイン（Windows 以外でのビルド用）。
 ' Mono には WMI が無いため、MdlFunc.GetMacAddress が呼ぶメンバーだけを、
 ' この端末のネットワークアダプター（System.Net.NetworkInformation）から実際に組み立てて返す。
-Imports System.Net.NetworkInformation
 
 Namespace System.Management
 
