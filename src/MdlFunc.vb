@@ -174,17 +174,19 @@ Module MdlFunc
 
         Dim result As String
 
-        '読み取り
-        Dim document As XmlDocument = New XmlDocument()
-        ' With no resolver, DTDs and external entities in the reply are not fetched.
-        document.XmlResolver = Nothing
-        document.LoadXml(reader.ReadToEnd())
-        result = document.DocumentElement.InnerText
-
-        'リソース解放
-        reader.Close()
-        writer.Close()
-        response.Close()
+        Try
+            '読み取り
+            Dim document As XmlDocument = New XmlDocument()
+            ' With no resolver, DTDs and external entities in the reply are not fetched.
+            document.XmlResolver = Nothing
+            document.LoadXml(reader.ReadToEnd())
+            result = document.DocumentElement.InnerText
+        Finally
+            'リソース解放
+            reader.Close()
+            writer.Close()
+            response.Close()
+        End Try
 
         'HashTableへ型変換
         p_resultValues = DeserializeHashtable(result)
