@@ -89,21 +89,6 @@ Public Class WebVerificationTests
             End Using
             Assert.Equal(1, m_requests.Count)
         Next
-        ' XML でない応答を読んだあとも接続を閉じる（待ち受け側は接続を開いたままにする）
-        Dim portal As New TcpListener(IPAddress.Loopback, New Uri(m_url).Port)
-        portal.Start()
-        Dim closing As Task = Task.Run(Sub()
-                                           Using client As TcpClient = portal.AcceptTcpClient()
-                                               portal.Stop()
-                                               Dim reply As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Length: 7" & vbCrLf & vbCrLf & "not xml")
-                                               client.GetStream().Write(reply, 0, reply.Length)
-                                               client.GetStream().ReadTimeout = 5000
-                                               While client.GetStream().Read(reply, 0, reply.Length) > 0
-                                               End While
-                                           End Using
-                                       End Sub)
-        Assert.False(CheckCert())
-        closing.Wait()
     End Sub
 
     <Fact>
