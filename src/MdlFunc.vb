@@ -159,18 +159,18 @@ Module MdlFunc
         ' for this host.
         request.ServicePoint.Expect100Continue = False
         'ここでPOST
-        Dim writer As Stream = request.GetRequestStream()
+        Dim stream As Stream = request.GetRequestStream()
         ' For example, {"N_KEY":"k"} is sent as htVal=%7b%22N_KEY%22%3a%22k%22%7d. The byte count
         ' written must equal ContentLength.
-        writer.Write(postBuffer, 0, postBuffer.Length)
-        writer.Close()
-        writer.Dispose()
+        stream.Write(postBuffer, 0, postBuffer.Length)
+        stream.Close()
+        stream.Dispose()
 
         '応答取得（ここでサーバーにアクセスする）
         Dim response As WebResponse = request.GetResponse()
-        writer = response.GetResponseStream()
+        stream = response.GetResponseStream()
         '応答をStringReaderにセット
-        Dim reader As StreamReader = New StreamReader(writer, m_encoding)
+        Dim reader As StreamReader = New StreamReader(stream, m_encoding)
 
         Dim result As String
 
@@ -184,7 +184,7 @@ Module MdlFunc
         Finally
             'リソース解放
             reader.Close()
-            writer.Close()
+            stream.Close()
             response.Close()
         End Try
 
