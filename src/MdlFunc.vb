@@ -263,9 +263,9 @@ Module MdlFunc
     Private Function GetMacAddress() As String
         Dim retValue As String = ""
         Try
-            Dim objWMIService As String = "SELECT * FROM Win32_NetworkAdapterConfiguration"
-            Dim objItems As ManagementObjectSearcher = New ManagementObjectSearcher(objWMIService)
-            Dim colItems As ManagementObjectCollection = objItems.Get()
+            Dim strQuery As String = "SELECT * FROM Win32_NetworkAdapterConfiguration"
+            Dim objSearcher As ManagementObjectSearcher = New ManagementObjectSearcher(strQuery)
+            Dim colItems As ManagementObjectCollection = objSearcher.Get()
             For Each objItem As ManagementObject In colItems
                 ' The last IP-enabled adapter that WMI lists wins. With none, the value stays
                 ' empty.
